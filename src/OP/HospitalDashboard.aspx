@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" Inherits="OP_HospitalDashboard" CodeFile="HospitalDashboard.aspx.vb" %>
+<%@ Page Language="VB" AutoEventWireup="false" Inherits="OP_HospitalDashboard" CodeBehind="HospitalDashboard.aspx.vb" %>
 
 <!DOCTYPE html>
 <html>
@@ -13,24 +13,27 @@
 
     <link href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" rel="stylesheet" type="text/css" />
 
+    <script src="../node_modules/jquery/jquery.min.js" type="text/javascript"></script>
+    <script src="../node_modules/jquery-ui-dist/jquery-ui.min.js" type="text/javascript"></script>
+
     <script type="text/javascript">
 
         $(document).ready(function () {
 
             $('#txtSelectedDate').datepicker({
                 dateFormat: "dd M yyyy",
-                currentDate: '<%=Date.Today.ToString("dd MMM yyyy")%>');
+                currentDate: '<%=Date.Today.ToString("dd MMM yyyy")%>'});
 
             $('#txtSelectedDate').val('<%=Date.Today.ToString("dd-MM-yyyy")%>');
 
             $("#btnPrevDate").click(function () {
-                var selectedDate = new Date($('#txtSelectedDate').val());
+                var selectedDate = $.datepicker.parseDate("dd-mm-yy", $('#txtSelectedDate').val());
                 selectedDate.setDate(selectedDate.getDate() - 1);
                 $('#txtSelectedDate').val($.datepicker.formatDate("dd-mm-yy", new Date(selectedDate)));
                 $("#btntxtSelectedDateHidden").click();
             });
             $("#btnNextDate").click(function () {
-                var selectedDate = new Date($('#txtSelectedDate').val());
+                var selectedDate = $.datepicker.parseDate("dd-mm-yy", $('#txtSelectedDate').val());
                 selectedDate.setDate(selectedDate.getDate() + 1);
                 $('#txtSelectedDate').val($.datepicker.formatDate("dd-mm-yy", new Date(selectedDate)));
                 $("#btntxtSelectedDateHidden").click();
