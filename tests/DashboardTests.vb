@@ -78,8 +78,9 @@ Public Class DashboardTests
         AddStep("P4", "PHARMACY", 12)
         AddStep("P5", "PHARMACY", 10.5)
         AddStep("P6", "SAMPLE", 12, 1)
+        AddStep("P7", "DISPENSE", 11)
         Dim xml As String = CallMethod("GetOPDTATGraph", SelDate)
-        Assert.Equal("2,0,0,2,0", String.Join(",", XDocument.Parse(xml).Descendants("set").Select(Function(s) s.@value)))
+        Assert.Equal("2,0,0,2,1", String.Join(",", XDocument.Parse(xml).Descendants("set").Select(Function(s) s.@value)))
     End Sub
 
     <Fact>

@@ -178,7 +178,6 @@ Partial Public Class OP_HospitalDashboard
                 strVal4 = ""
                 strVal5 = ""
             End If
-            strVal5 = "0"
             strQuery = "<chart theme='fusion'  subcaption=''    showNames='1' showValues='1'  formatNumberScale='0'  plotfillalpha='100'   >"
             strQuery = strQuery & "    <categories>"
             strQuery = strQuery & "        <category label='Appointment > Consultation' />"
