@@ -49,7 +49,7 @@ Public Class HospitalDashboardBLL
     End Function
 
     Private Function GetStepTAT(ByVal HoCode As String, ByVal days As Integer, ByVal fromDate As Date, ByVal pending As String, ByVal ParamArray types() As String) As DataTable
-        Dim strQuery As String = "SELECT s.type, extract(epoch FROM coalesce(s.endtime, @now) - s.starttime) / 3600 AS duration," &
+        Dim strQuery As String = "SELECT s.type, floor(extract(epoch FROM coalesce(s.endtime, @now) - s.starttime) / 3600) AS duration," &
             " s.starttime AS ""entryDate"", p.pt_no AS ""Pt_no"", p.ptc_ptname, p.age AS ""Age"", p.sex" &
             " FROM workflowsteps s JOIN patients p ON p.hocode = s.hocode AND p.pt_no = s.pt_no" &
             " WHERE s.hocode = @hocode AND s.type = ANY(@types) AND (@pending <> 'Y' OR s.endtime IS NULL)" &

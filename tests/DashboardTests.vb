@@ -26,10 +26,10 @@ Public Class DashboardTests
         AddStep("P5", "OP", 4)
         AddStep("P6", "OP", 12, 1)
         AddStep("P7", "OP", 30)
-        AddStep("P1", "LAB", 2.5)
+        AddStep("P1", "LAB", 5.5)
         AddStep("P8", "OP", 2.5, hoCode:=OtherHoCode)
         Dim result = CallMethod("GetConsultationTAT", SelDate)
-        Assert.Equal("1,2,2", Bands(result, "OP"))
+        Assert.Equal("1,2,1", Bands(result, "OP"))
         Assert.Equal("1,0,0", Bands(result, "LAB"))
         Assert.Equal("0,0,0", Bands(result, "DISPENSE"))
     End Sub
@@ -80,7 +80,7 @@ Public Class DashboardTests
         AddStep("P6", "SAMPLE", 12, 1)
         AddStep("P7", "DISPENSE", 11)
         Dim xml As String = CallMethod("GetOPDTATGraph", SelDate)
-        Assert.Equal("2,0,0,2,1", String.Join(",", XDocument.Parse(xml).Descendants("set").Select(Function(s) s.@value)))
+        Assert.Equal("2,0,0,1,1", String.Join(",", XDocument.Parse(xml).Descendants("set").Select(Function(s) s.@value)))
     End Sub
 
     <Fact>
@@ -112,7 +112,7 @@ Public Class DashboardTests
 
     <Fact>
     Public Sub LabResultEntryTATCountsTheDaysOpenStepsInEachBand()
-        AddStep("P1", "LABRESULT", 2.5)
+        AddStep("P1", "LABRESULT", 3.5)
         AddStep("P2", "RADBOOK", 7)
         AddStep("P3", "RADACCEPT", 12)
         AddStep("P4", "LABVERIFY", 12, 1)

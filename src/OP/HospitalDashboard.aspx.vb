@@ -20,23 +20,23 @@ Partial Public Class OP_HospitalDashboard
             objGenFunction.ConvertToDate(paramData("seldate"), seldate, "dd/MM/yyyy")
             dt = fnobj.GetConsultationTAT(paramData("HoCode"), 0, seldate, "Y")
             If dt.Rows.Count > 0 Then
-                dtResult.Add("1-OP", dt.Select("duration>2 and duration<3 and type='OP' ").Length)
+                dtResult.Add("1-OP", dt.Select("duration>2 and duration<6 and type='OP' ").Length)
                 dtResult.Add("2-OP", dt.Select("duration>5 and duration<11  and type='OP' ").Length)
                 dtResult.Add("3-OP", dt.Select("duration>10  and type='OP' ").Length)
 
-                dtResult.Add("1-LAB", dt.Select("duration>2 and duration<3 and type='LAB' ").Length)
+                dtResult.Add("1-LAB", dt.Select("duration>2 and duration<6 and type='LAB' ").Length)
                 dtResult.Add("2-LAB", dt.Select("duration>5 and duration<11  and type='LAB' ").Length)
                 dtResult.Add("3-LAB", dt.Select("duration>10  and type='LAB' ").Length)
 
-                dtResult.Add("1-SAMPLE", dt.Select("duration>2 and duration<3 and type='SAMPLE' ").Length)
+                dtResult.Add("1-SAMPLE", dt.Select("duration>2 and duration<6 and type='SAMPLE' ").Length)
                 dtResult.Add("2-SAMPLE", dt.Select("duration>5 and duration<11  and type='SAMPLE' ").Length)
                 dtResult.Add("3-SAMPLE", dt.Select("duration>10  and type='SAMPLE' ").Length)
 
-                dtResult.Add("1-PHARMACY", dt.Select("duration>2 and duration<3 and type='PHARMACY' ").Length)
+                dtResult.Add("1-PHARMACY", dt.Select("duration>2 and duration<6 and type='PHARMACY' ").Length)
                 dtResult.Add("2-PHARMACY", dt.Select("duration>5 and duration<11  and type='PHARMACY' ").Length)
                 dtResult.Add("3-PHARMACY", dt.Select("duration>10  and type='PHARMACY' ").Length)
 
-                dtResult.Add("1-DISPENSE", dt.Select("duration>2 and duration<3 and type='DISPENSE' ").Length)
+                dtResult.Add("1-DISPENSE", dt.Select("duration>2 and duration<6 and type='DISPENSE' ").Length)
                 dtResult.Add("2-DISPENSE", dt.Select("duration>5 and duration<11  and type='DISPENSE' ").Length)
                 dtResult.Add("3-DISPENSE", dt.Select("duration>10  and type='DISPENSE' ").Length)
             Else
@@ -308,19 +308,19 @@ Partial Public Class OP_HospitalDashboard
             objGenFunction.ConvertToDate(paramData("seldate"), seldate, "dd/MM/yyyy")
             dt = fnobj.GetLabResultEntryTAT(paramData("HoCode"), 0, seldate, "Y")
             If dt.Rows.Count > 0 Then
-                dtResult.Add("1-LABRESULT", dt.Select("duration>2 and duration<3 and type='LABRESULT' ").Length)
+                dtResult.Add("1-LABRESULT", dt.Select("duration>2 and duration<6 and type='LABRESULT' ").Length)
                 dtResult.Add("2-LABRESULT", dt.Select("duration>5 and duration<11  and type='LABRESULT' ").Length)
                 dtResult.Add("3-LABRESULT", dt.Select("duration>10  and type='LABRESULT' ").Length)
 
-                dtResult.Add("1-LABVERIFY", dt.Select("duration>2 and duration<3 and type='LABVERIFY' ").Length)
+                dtResult.Add("1-LABVERIFY", dt.Select("duration>2 and duration<6 and type='LABVERIFY' ").Length)
                 dtResult.Add("2-LABVERIFY", dt.Select("duration>5 and duration<11  and type='LABVERIFY' ").Length)
                 dtResult.Add("3-LABVERIFY", dt.Select("duration>10  and type='LABVERIFY' ").Length)
 
-                dtResult.Add("1-RADBOOK", dt.Select("duration>2 and duration<3 and type='RADBOOK' ").Length)
+                dtResult.Add("1-RADBOOK", dt.Select("duration>2 and duration<6 and type='RADBOOK' ").Length)
                 dtResult.Add("2-RADBOOK", dt.Select("duration>5 and duration<11  and type='RADBOOK' ").Length)
                 dtResult.Add("3-RADBOOK", dt.Select("duration>10  and type='RADBOOK' ").Length)
 
-                dtResult.Add("1-RADACCEPT", dt.Select("duration>2 and duration<3 and type='RADACCEPT' ").Length)
+                dtResult.Add("1-RADACCEPT", dt.Select("duration>2 and duration<6 and type='RADACCEPT' ").Length)
                 dtResult.Add("2-RADACCEPT", dt.Select("duration>5 and duration<11  and type='RADACCEPT' ").Length)
                 dtResult.Add("3-RADACCEPT", dt.Select("duration>10  and type='RADACCEPT' ").Length)
 
