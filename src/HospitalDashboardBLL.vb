@@ -11,7 +11,7 @@ Public Class HospitalDashboardBLL
         Return GetStepTAT(HoCode, days, fromDate, pending, "LAB")
     End Function
 
-    Public Function GetSampleCollectiontTAT(ByVal HoCode As String, ByVal days As Integer, ByVal fromDate As Date, ByVal pending As String) As DataTable
+    Public Function GetSampleCollectionTAT(ByVal HoCode As String, ByVal days As Integer, ByVal fromDate As Date, ByVal pending As String) As DataTable
         Return GetStepTAT(HoCode, days, fromDate, pending, "SAMPLE")
     End Function
 

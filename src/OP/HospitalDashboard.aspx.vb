@@ -95,7 +95,7 @@ Partial Public Class OP_HospitalDashboard
             Dim strQuery As String = ""
             Dim fnobj As New HospitalDashboardBLL
             Dim dt As New DataTable
-            dt = fnobj.GetSampleCollectiontTAT(paramData("HoCode"), 0, Nothing, "Y")
+            dt = fnobj.GetSampleCollectionTAT(paramData("HoCode"), 0, Nothing, "Y")
             If dt.Rows.Count > 0 Then
                 dtResult.Add("1", dt.Select("duration>2").Length)
                 dtResult.Add("2", dt.Select("duration>5").Length)
