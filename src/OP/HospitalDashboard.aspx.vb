@@ -13,7 +13,6 @@ Partial Public Class OP_HospitalDashboard
         Dim objGenFunction As New GenFunction
         Dim dtResult As New Dictionary(Of String, String)
         Try
-            Dim strQuery As String = ""
             Dim fnobj As New HospitalDashboardBLL
             Dim dt As New DataTable
             Dim seldate As Date
@@ -71,7 +70,6 @@ Partial Public Class OP_HospitalDashboard
         Dim objGenFunction As New GenFunction
         Dim dtResult As New Dictionary(Of String, String)
         Try
-            Dim strQuery As String = ""
             Dim fnobj As New HospitalDashboardBLL
             Dim dt As New DataTable
             dt = fnobj.GetLabRequestTAT(paramData("HoCode"), 0, Nothing, "Y")
@@ -92,7 +90,6 @@ Partial Public Class OP_HospitalDashboard
         Dim objGenFunction As New GenFunction
         Dim dtResult As New Dictionary(Of String, String)
         Try
-            Dim strQuery As String = ""
             Dim fnobj As New HospitalDashboardBLL
             Dim dt As New DataTable
             dt = fnobj.GetSampleCollectionTAT(paramData("HoCode"), 0, Nothing, "Y")
@@ -112,7 +109,6 @@ Partial Public Class OP_HospitalDashboard
         Dim objGenFunction As New GenFunction
         Dim dtResult As New Dictionary(Of String, String)
         Try
-            Dim strQuery As String = ""
             Dim fnobj As New HospitalDashboardBLL
             Dim dt As New DataTable
             dt = fnobj.GetPharmacyRequestTAT(paramData("HoCode"), 0, Nothing, "Y")
@@ -132,7 +128,6 @@ Partial Public Class OP_HospitalDashboard
         Dim objGenFunction As New GenFunction
         Dim dtResult As New Dictionary(Of String, String)
         Try
-            Dim strQuery As String = ""
             Dim fnobj As New HospitalDashboardBLL
             Dim dt As New DataTable
             dt = fnobj.GetPharmacyDispenseTAT(paramData("HoCode"), 0, Nothing, "Y")
@@ -154,7 +149,6 @@ Partial Public Class OP_HospitalDashboard
         Dim strResult As String
         Try
             Dim strQuery As String = ""
-            Dim strData As New StringBuilder
             Dim fnobj As New HospitalDashboardBLL
             Dim dt As New DataTable
             Dim seldate As Date
@@ -301,7 +295,6 @@ Partial Public Class OP_HospitalDashboard
         Dim objGenFunction As New GenFunction
         Dim dtResult As New Dictionary(Of String, String)
         Try
-            Dim strQuery As String = ""
             Dim fnobj As New HospitalDashboardBLL
             Dim dt As New DataTable
             Dim seldate As Date
@@ -355,7 +348,6 @@ Partial Public Class OP_HospitalDashboard
         Dim objGenFunction As New GenFunction
         Dim dtResult As New Dictionary(Of String, String)
         Try
-            Dim strQuery As String = ""
             Dim fnobj As New HospitalDashboardBLL
             Dim dt As New DataTable
             dt = fnobj.GetLabResultVerificationTAT(paramData("HoCode"), 0, Nothing, "Y")
@@ -377,7 +369,6 @@ Partial Public Class OP_HospitalDashboard
         Dim objGenFunction As New GenFunction
         Dim dtResult As New Dictionary(Of String, String)
         Try
-            Dim strQuery As String = ""
             Dim fnobj As New HospitalDashboardBLL
             Dim dt As New DataTable
             dt = fnobj.GetRadiologyArrivalTAT(paramData("HoCode"), 0, Nothing, "Y")
